@@ -64,9 +64,9 @@ Public Class Browser
     Public Property Response As HttpResponseMessage
     Public Property Html As String
 
-    Public Sub New(Optional signIn As Boolean = True)
+    Public Sub New(Optional signIn As Boolean = True, Optional userName As String = "demo")
         If signIn Then
-            Send(HttpMethod.Post, "/Obsalia/Login.aspx", New FormUrlEncodedContent(New Dictionary(Of String, String) From {{"UserName", "demo"}, {"Password", "demo"}}))
+            Send(HttpMethod.Post, "/Obsalia/Login.aspx", New FormUrlEncodedContent(New Dictionary(Of String, String) From {{"UserName", userName}, {"Password", "demo"}}))
         End If
     End Sub
 

@@ -95,6 +95,19 @@ Public Class Step3Tests
     End Sub
 
     <Fact>
+    Public Sub ViewAndDelete_FindTheDocumentOfALoginNameWithAnApostrophe()
+        SiteFixture.Sql("DELETE FROM Profiles WHERE UserName = 'o''neil'; INSERT INTO Profiles VALUES ('o''neil', 'CartID', '1'), ('o''neil', 'PromotionID', '55');")
+        Dim user As New Browser(True, "o'neil")
+        user.Open(Page)
+        user.PostBack(Pdf, "btnUpload=Upload")
+        user.PostBack("__EVENTTARGET=lnkUpload1")
+        Assert.Equal("%PDF-1.4 receipt", user.Html)
+        user.Open(Page)
+        user.PostBack("btnDeleteUpload1.x=5", "btnDeleteUpload1.y=5")
+        Assert.False(File.Exists("/tmp/obsalia/Uploads/Obsalia/o'neil/1/Document 1.pdf"))
+    End Sub
+
+    <Fact>
     Public Sub Accept_EnablesAndDisablesSubmit()
         Dim user As Browser = Opened()
         Assert.Contains("disabled=""disabled"" id=""btnSubmit"" class=""michButton-Off""", user.Html)

@@ -671,25 +671,24 @@ Partial Class Obsalia_User_Step3
             For Each file As FileInfo In TargetDirInfo.GetFiles()
                 If file.FullName.Contains("Document 1") Then
                     lnkUpload1.Visible = True
-                    ' The HTML-encoded full path kept here is what the delete, view and save code
-                    ' read back later.
-                    lnkUpload1.CommandArgument = Server.HtmlEncode(_uploadRootDirectory & saveDirectory & "\" & file.Name)
+                    ' The full path kept here is what the delete, view and save code read back later.
+                    lnkUpload1.CommandArgument = _uploadRootDirectory & saveDirectory & "\" & file.Name
                     btnDeleteUpload1.Visible = True
-                    btnDeleteUpload1.CommandArgument = Server.HtmlEncode(_uploadRootDirectory & saveDirectory & "\" & file.Name)
+                    btnDeleteUpload1.CommandArgument = _uploadRootDirectory & saveDirectory & "\" & file.Name
                     FileUpload1.Visible = False
                 End If
                 If file.FullName.Contains("Document 2") Then
                     lnkUpload2.Visible = True
-                    lnkUpload2.CommandArgument = Server.HtmlEncode(_uploadRootDirectory & saveDirectory & "\" & file.Name)
+                    lnkUpload2.CommandArgument = _uploadRootDirectory & saveDirectory & "\" & file.Name
                     btnDeleteUpload2.Visible = True
-                    btnDeleteUpload2.CommandArgument = Server.HtmlEncode(_uploadRootDirectory & saveDirectory & "\" & file.Name)
+                    btnDeleteUpload2.CommandArgument = _uploadRootDirectory & saveDirectory & "\" & file.Name
                     FileUpload2.Visible = False
                 End If
                 If file.FullName.Contains("Document 3") Then
                     lnkUpload3.Visible = True
-                    lnkUpload3.CommandArgument = Server.HtmlEncode(_uploadRootDirectory & saveDirectory & "\" & file.Name)
+                    lnkUpload3.CommandArgument = _uploadRootDirectory & saveDirectory & "\" & file.Name
                     btnDeleteUpload3.Visible = True
-                    btnDeleteUpload3.CommandArgument = Server.HtmlEncode(_uploadRootDirectory & saveDirectory & "\" & file.Name)
+                    btnDeleteUpload3.CommandArgument = _uploadRootDirectory & saveDirectory & "\" & file.Name
                     FileUpload3.Visible = False
                 End If
             Next
@@ -809,7 +808,14 @@ Partial Class Obsalia_User_Step3
         mailMessage.AlternateViews.Add(view)
         ' The parameterless SmtpClient takes its host and credentials from the application's mail
         ' settings.
-        smtpClient.Send(mailMessage)
+        ' The client and both messages are released even when sending throws.
+        Try
+            smtpClient.Send(mailMessage)
+        Finally
+            smtpClient.Dispose()
+            mailMessage.Dispose()
+            message.Dispose()
+        End Try
 
 
         smtpClient = Nothing
