@@ -443,7 +443,7 @@ Partial Class Obsalia_User_Step3
     Protected Sub LoadPageData()
 
         'trace
-        Diagnostics.CurrentContext.AddTraceInfo(Me.[GetType]().Name, "LoadPageData", String.Empty)
+        Diagnostics.CurrentContext.AddTraceInfo(Me.GetType().Name, "LoadPageData", String.Empty)
 
         'get user profile
         Dim oUserLogin As New UserLogin() With {.LoginName = Page.User.Identity.Name, .LoginStatus = UserLogin.Status.LoginSuccess}
@@ -468,7 +468,7 @@ Partial Class Obsalia_User_Step3
     Protected Sub SavePageData()
 
         'trace
-        Diagnostics.CurrentContext.AddTraceInfo(Me.[GetType]().Name, "SavePageData", String.Empty)
+        Diagnostics.CurrentContext.AddTraceInfo(Me.GetType().Name, "SavePageData", String.Empty)
 
         'build the object with the values
         Dim step3 As New Step3Values()
@@ -531,7 +531,7 @@ Partial Class Obsalia_User_Step3
     Protected Sub SubmitReward()
 
         'trace
-        Diagnostics.CurrentContext.AddTraceInfo(Me.[GetType]().Name, "SubmitReward", String.Empty)
+        Diagnostics.CurrentContext.AddTraceInfo(Me.GetType().Name, "SubmitReward", String.Empty)
 
         'see if admin user is submitting
         Dim isUserOverridden As Boolean = False
@@ -738,7 +738,7 @@ Partial Class Obsalia_User_Step3
     Protected Sub SendSubmissionEmail()
 
         'trace
-        Diagnostics.CurrentContext.AddTraceInfo(Me.[GetType]().Name, "SendSubmissionEmail", String.Empty)
+        Diagnostics.CurrentContext.AddTraceInfo(Me.GetType().Name, "SendSubmissionEmail", String.Empty)
 
         Dim oUserLogin As New UserLogin() With {.LoginName = Page.User.Identity.Name, .LoginStatus = UserLogin.Status.LoginSuccess}
         ' This call refreshes the user profile that supplies the address and name fields below.
@@ -755,7 +755,7 @@ Partial Class Obsalia_User_Step3
 
         'Build Mail Message
         mailMessage.From = New MailAddress(ConfigurationManager.AppSettings("ContactUsEmail"), "Obsalia Fulfillment Center")
-        mailMessage.[To].Add(New MailAddress(_userProfile.EmailAddress))
+        mailMessage.To.Add(New MailAddress(_userProfile.EmailAddress))
         ' The email address serves as the recipient list for the rendered message. Only its body
         ' is used.
         bodyText = _userProfile.EmailAddress
