@@ -223,7 +223,7 @@ Partial Class Obsalia_User_Step3
 
             'get data from profile
             If Profile.CartID > 0 Then
-                CartID = Integer.Parse(Profile.CartID)
+                CartID = Profile.CartID
             Else
                 ' The one-argument Redirect ends the response immediately, so nothing after it
                 ' runs when there is no cart.
@@ -232,7 +232,7 @@ Partial Class Obsalia_User_Step3
 
             'get data from profile
             If Profile.PromotionID > 0 Then
-                PromotionID = Integer.Parse(Profile.PromotionID)
+                PromotionID = Profile.PromotionID
             Else
                 HttpContext.Current.Response.Redirect("~/Obsalia/User/Dahsboard.aspx")
             End If
@@ -299,17 +299,15 @@ Partial Class Obsalia_User_Step3
             'submit the reward
             If _saveCartID = -1 Then
                 ' Only an error email and a popup result; the submission step is skipped.
-                Dim ExceptionInstance As New Exception("Stored procedure returned -1.")
                 'send error email
-                Diagnostics.CurrentContext.SendErrorEmail(ExceptionInstance)
+                Diagnostics.CurrentContext.SendErrorEmail(New Exception("Stored procedure returned -1."))
                 ModalPopup.ShowPopup(GenericPopup.PopUpButton.OK, GenericPopup.PopUpIcon.Error, GenericPopup.PopUpWidth.Small, "Save Page Data", "An error occurred while attempting to save the page data.", String.Empty, String.Empty)
             Else
                 SubmitReward()
 
                 If _submissionResult.SubmissionID = -1 Then
-                    Dim ExceptionInstance As New Exception("Stored procedure returned -1.")
                     'send error email
-                    Diagnostics.CurrentContext.SendErrorEmail(ExceptionInstance)
+                    Diagnostics.CurrentContext.SendErrorEmail(New Exception("Stored procedure returned -1."))
                     ModalPopup.ShowPopup(GenericPopup.PopUpButton.OK, GenericPopup.PopUpIcon.Error, GenericPopup.PopUpWidth.Small, "Submit Reward", "An error occurred while attempting to submit the reward.", String.Empty, String.Empty)
                 Else
                     ' The email is sent before the profile is updated, so a send failure leaves
@@ -622,7 +620,7 @@ Partial Class Obsalia_User_Step3
                         Directory.CreateDirectory(_uploadRootDirectory & saveDirectory & "\")
                         Dim TargetDirInfo As New DirectoryInfo(_uploadRootDirectory & saveDirectory & "\")
                         For Each file As FileInfo In TargetDirInfo.GetFiles()
-                            If file.FullName.Contains(("Document " + docNumber.ToString())) Then
+                            If file.FullName.Contains("Document " + docNumber.ToString()) Then
                                 file.Delete()
                             End If
                         Next
@@ -630,7 +628,7 @@ Partial Class Obsalia_User_Step3
                     Else
                         Dim TargetDirInfo As New DirectoryInfo(_uploadRootDirectory & saveDirectory & "\")
                         For Each file As FileInfo In TargetDirInfo.GetFiles()
-                            If file.FullName.Contains(("Document " + docNumber.ToString())) Then
+                            If file.FullName.Contains("Document " + docNumber.ToString()) Then
                                 file.Delete()
                             End If
                         Next
@@ -748,7 +746,6 @@ Partial Class Obsalia_User_Step3
         Dim mailMessage As New MailMessage()
         ' MailDefinition only renders the template body. The message actually sent is mailMessage.
         Dim mail As New MailDefinition()
-        Dim bodyText As String = String.Empty
         ' A bare control is passed as owner to resolve the "~" path of BodyFileName.
         Dim lc As New Control()
         Dim smtpClient As New SmtpClient()
@@ -756,14 +753,11 @@ Partial Class Obsalia_User_Step3
         'Build Mail Message
         mailMessage.From = New MailAddress(ConfigurationManager.AppSettings("ContactUsEmail"), "Obsalia Fulfillment Center")
         mailMessage.To.Add(New MailAddress(_userProfile.EmailAddress))
-        ' The email address serves as the recipient list for the rendered message. Only its body
-        ' is used.
-        bodyText = _userProfile.EmailAddress
         mailMessage.Subject = "Obsalia Consumer Submission Confirmation"
 
         'Build mail definition
         mail.BodyFileName = "~/Obsalia/Email/Submission.htm"
-        mail.From = ConfigurationManager.AppSettings("ContactUsEmail").ToString()
+        mail.From = ConfigurationManager.AppSettings("ContactUsEmail")
         mail.IsBodyHtml = True
         Dim replacements As New ListDictionary()
         'map values
@@ -801,7 +795,9 @@ Partial Class Obsalia_User_Step3
         End If
 
         'Create new mail message
-        Dim message As MailMessage = mail.CreateMailMessage(bodyText, replacements, lc)
+        ' The email address serves as the recipient list for the rendered message. Only its body
+        ' is used.
+        Dim message As MailMessage = mail.CreateMailMessage(_userProfile.EmailAddress, replacements, lc)
 
         ' The rendered HTML goes in as the only alternate view, with no charset given.
         Dim view As AlternateView = AlternateView.CreateAlternateViewFromString(message.Body, Nothing, System.Net.Mime.MediaTypeNames.Text.Html)
